@@ -676,7 +676,7 @@ Module ExcelFunctions
             ' Release objects
             If Not workRange Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(workRange)
             ' Only the sheet reference is released. The sheet itself stays in the workbook.
-            If Not targetSheet Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
+            If Not targetSheet Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
         End Try
 
         ' Always True, including after a logged exception or a stopped run.
@@ -708,8 +708,8 @@ Module ExcelFunctions
             Return False
         Finally
             ' Release objects
-            If Not targetSheet Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
-            If Not targetSheets Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheets)
+            If Not targetSheet Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
+            If Not targetSheets Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetSheets) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheets)
         End Try
     End Function 
 

@@ -555,9 +555,9 @@ Partial Public Class JSSheetAddin
             ' Each COM wrapper taken above is released on every path, newest first, so Excel
             ' is not left holding them. The Nothing checks cover failures that happen before a
             ' variable is assigned.
-            If Not ExcelWorksheetActiveRange Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheetActiveRange)
-            If Not ExcelWorksheet Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheet)
-            If Not ExcelWorksheets Is Nothing Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheets)
+            If Not ExcelWorksheetActiveRange Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ExcelWorksheetActiveRange) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheetActiveRange)
+            If Not ExcelWorksheet Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ExcelWorksheet) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheet)
+            If Not ExcelWorksheets Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(ExcelWorksheets) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(ExcelWorksheets)
         End Try
     End Sub
 
