@@ -31,6 +31,19 @@ Public Class Host
         Environment.CurrentDirectory = WorkFolder
     End Sub
 
+    ''' <summary>
+    ''' Starts the data server stand-in on a free local port, serving the sample sets to user
+    ''' "trader" with password "secret", and points the ServerAddress setting at it.
+    ''' </summary>
+    Public Function StartServer() As Net.HttpListener
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        SELVEREN.Library.Registry.ApplicationSetting.Save(SELVEREN.Library.Registry.ApplicationSetting.RegistryPath.ToolSetRegistry, SELVEREN.Library.Registry.ApplicationSetting.RegistryValue.ServerAddress, "http://127.0.0.1:" & port)
+        Return DataServer.Start(port, DataFolder, "trader", "secret")
+    End Function
+
     Public Function Run(ParamArray actions As String()) As _Application
         Dim excelApp As _Application = Nothing
         Dim failure As Exception = Nothing
@@ -58,9 +71,14 @@ Public Class Host
         If dialog Is Nothing Then Return
         If TypeOf dialog Is LoginForm Then
             If _inLogin OrElse LoginSteps.Count = 0 Then Return
+            ' Taken from the message loop, not in this tick, so that the timer goes on
+            ' answering the dialogs the step opens.
             _inLogin = True
-            LoginSteps.Dequeue()(CType(dialog, LoginForm))
-            _inLogin = False
+            Dim loginStep As Action(Of LoginForm) = LoginSteps.Dequeue()
+            dialog.BeginInvoke(Sub()
+                                   loginStep(CType(dialog, LoginForm))
+                                   _inLogin = False
+                               End Sub)
         Else
             Dim field As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
             Dialogs.Add(dialog.Text & ": " & If(field Is Nothing, String.Join(" ", dialog.Controls.Cast(Of Control)().Select(Function(c) c.Text)), CStr(field.GetValue(dialog))))

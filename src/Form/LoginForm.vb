@@ -232,16 +232,10 @@ Namespace Form.Login
         ' Downloads <ServerAddress>/<serverFilename> to DownloadTmpDirectory\<tmpFilename>,
         ' sending the user name and password as Basic authentication.
         Private Sub DownloadFile(serverFilename As String, tmpFilename As String)
-            Dim address As Uri = Nothing
-            If Not Uri.TryCreate(ServerAddress.Trim().TrimEnd("/"c) & "/" & serverFilename, UriKind.Absolute, address) _
-                    OrElse (address.Scheme <> Uri.UriSchemeHttp AndAlso address.Scheme <> Uri.UriSchemeHttps) Then
-                Throw New UriFormatException("The server address is not a valid http address.")
-            End If
-
             Dim credentials As String = Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(Username & ":" & Password))
             Using client As New System.Net.WebClient()
                 client.Headers(System.Net.HttpRequestHeader.Authorization) = "Basic " & credentials
-                client.DownloadFile(address, System.IO.Path.Combine(DownloadTmpDirectory, tmpFilename))
+                client.DownloadFile(ServerAddress.TrimEnd("/"c) & "/" & serverFilename, System.IO.Path.Combine(DownloadTmpDirectory, tmpFilename))
             End Using
         End Sub
 

@@ -41,38 +41,19 @@ Public Module DataServer
             Dim auth As String = context.Request.Headers("Authorization")
             If auth <> expected Then
                 response.AddHeader("WWW-Authenticate", "Basic realm=""JSSheet""")
-                Reply(response, 401, "Unauthorized")
-                Return
-            End If
-
-            If context.Request.HttpMethod <> "GET" Then
-                Reply(response, 405, "Method Not Allowed")
+                Reply(response, 401, Encoding.UTF8.GetBytes("Unauthorized"))
                 Return
             End If
 
             Dim name As String = Uri.UnescapeDataString(context.Request.Url.AbsolutePath.TrimStart("/"c))
-            If name = "" OrElse name.Contains("/") OrElse name.Contains("\") OrElse name.Contains("..") _
-                    OrElse name.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 Then
-                Reply(response, 404, "Not Found")
+            ' A plain file name of the folder only.
+            Dim fileName As String = Path.Combine(folder, Path.GetFileName(name))
+            If Path.GetFileName(name) <> name OrElse Not File.Exists(fileName) Then
+                Reply(response, 404, Encoding.UTF8.GetBytes("Not Found"))
                 Return
             End If
 
-            Dim fileName As String = Path.Combine(folder, name)
-            If Not File.Exists(fileName) Then
-                Reply(response, 404, "Not Found")
-                Return
-            End If
-
-            Dim data() As Byte = File.ReadAllBytes(fileName)
-            response.StatusCode = 200
-            If name.EndsWith(".csv", StringComparison.OrdinalIgnoreCase) Then
-                response.ContentType = "text/csv"
-            Else
-                response.ContentType = "application/octet-stream"
-            End If
-            response.ContentLength64 = data.Length
-            response.OutputStream.Write(data, 0, data.Length)
-            response.OutputStream.Close()
+            Reply(response, 200, File.ReadAllBytes(fileName))
         Catch ex As Exception
             Try
                 response.Abort()
@@ -81,10 +62,8 @@ Public Module DataServer
         End Try
     End Sub
 
-    Private Sub Reply(response As HttpListenerResponse, status As Integer, text As String)
-        Dim data() As Byte = Encoding.UTF8.GetBytes(text)
+    Private Sub Reply(response As HttpListenerResponse, status As Integer, data() As Byte)
         response.StatusCode = status
-        response.ContentType = "text/plain"
         response.ContentLength64 = data.Length
         response.OutputStream.Write(data, 0, data.Length)
         response.OutputStream.Close()
