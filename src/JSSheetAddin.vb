@@ -316,7 +316,7 @@ Partial Public Class JSSheetAddin
             AdxRibbonEditBox_SetID.Enabled = False
             AdxRibbonButton_CloseSheet.Enabled = False
             AdxRibbonButton_TechnicalSupport.Enabled = False
-            AdxRibbonButton_About.Enabled = False
+            AdxRibbonButton_SupportHelp.Enabled = False
             ' Stop Execution stays enabled so the running work can still be cancelled.
             AdxRibbonButton_StopExecution.Enabled = True
             '
@@ -344,7 +344,7 @@ Partial Public Class JSSheetAddin
             AdxRibbonButton_RefreshData.Enabled = True
             AdxRibbonButton_CloseSheet.Enabled = True
             AdxRibbonButton_TechnicalSupport.Enabled = True
-            AdxRibbonButton_About.Enabled = True
+            AdxRibbonButton_SupportHelp.Enabled = True
             AdxRibbonButton_StopExecution.Enabled = True
             '
             ' Wait for Check For Update

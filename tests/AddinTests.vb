@@ -78,8 +78,9 @@ Public Class AddinTests
     <Fact>
     Public Sub Message2025DisablesTheRibbonButStopExecutionAnd2026EnablesIt()
         Dim host As New Host()
-        Dim excelApp = host.Run("message:2025", "click:Trader Sheet Essential", "click:Stop Execution")
+        Dim excelApp = host.Run("message:2025", "click:Trader Sheet Essential", "click:Help", "click:Stop Execution")
         Assert.Contains("Refused: Trader Sheet Essential is disabled", host.Lines)
+        Assert.Contains("Refused: Help is disabled", host.Lines)
         Assert.DoesNotContain("Refused: Stop Execution is disabled", host.Lines)
         Assert.Equal(1, excelApp.ActiveWorkbook.Worksheets.Count)
         excelApp = host.Run("message:2025", "message:2026", "click:Trader Sheet Essential")
