@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports SELVEREN.Library.Utilities
 
 Namespace Data.PriceMap
 
