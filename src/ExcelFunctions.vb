@@ -278,7 +278,9 @@ Module ExcelFunctions
         Dim waitForm As New WaitForm()
         Dim returnValue As Boolean = True
 
-        ' A call made while the flag is set does no work and returns True.
+        ' A call made while the flag is set does no work, returns True and leaves the running
+        ' call's settings alone.
+        If ApplicationDefine.JSSheetIsRunning Then Return True
         Try
             ' **** JSSHEET RUNNING ****
             If Not ApplicationDefine.JSSheetIsRunning Then
@@ -297,10 +299,10 @@ Module ExcelFunctions
 
                 ' Load application data
                 If LoadMarketData(marketIndicator, marketPriceMap, outputSet, reloadFlag, quitFlag) Then
-                    ' If this is initial run, or date arguments were not specified, stretch date range over all dates
-                    If Not reloadFlag AndAlso Not dateLatest Is Nothing And Not dateOldest Is Nothing Then
+                    ' On an initial run without date arguments, stretch date range over all dates
+                    If Not reloadFlag AndAlso dateLatest Is Nothing And dateOldest Is Nothing And dateRange Is Nothing Then
                         dateLatest = marketIndicator.DisplayDateFirst
-                        dateOldest = marketIndicator.DisplayDateFirst
+                        dateOldest = marketIndicator.DisplayDateLast
                     End If
 
                     ' Initialize and set default argument values if they are not specified
@@ -333,7 +335,7 @@ Module ExcelFunctions
                         Dim symbolSortedList As List(Of Integer) = marketIndicator.GetFilteredSymbolList(dateLatest, dateOldest, symbolShow, symbolHide)
 
                         ' Write data into spreadsheet 
-                        WriteExcelSheet(app, title, inputArguments, _
+                        returnValue = WriteExcelSheet(app, title, inputArguments, _
                                     symbolSortedList, outputView, outputStyle, _
                                         marketIndicator, marketPriceMap, _
                                     newSheet, excelSheetName, dateLatest, dateOldest)
@@ -404,7 +406,7 @@ Module ExcelFunctions
             dateOldest = FormatDateStringToUSFormat(DateTime.Today.ToString("MM/dd/yyyy"))
         End If
 
-        ' Any exception below is logged and swallowed, and the function still returns True.
+        ' Any exception below is logged and shown, and the function returns False.
         Try
             ' Relocate to new sheet to store indicator values
             If newSheet Then
@@ -672,6 +674,8 @@ Module ExcelFunctions
 
         Catch ex As Exception
             WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "399", Nothing, False)
+            MessageBox.Show(ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         Finally
             ' Release objects
             If Not workRange Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(workRange)
@@ -679,7 +683,7 @@ Module ExcelFunctions
             If Not targetSheet Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
         End Try
 
-        ' Always True, including after a logged exception or a stopped run.
+        ' True also after a stopped run.
         Return True
     End Function ' WriteExcelSheet
 

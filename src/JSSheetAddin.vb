@@ -420,7 +420,7 @@ Partial Public Class JSSheetAddin
                         If ExcelApp.ActiveSheet.Range("B1").Value Is Nothing Then
                             ExcelTitle = Library.Utilities.Utilities.GetDefaultTitle(stringArgumentGrid)
                         Else
-                            ExcelTitle = Library.Utilities.Utilities.GetDefaultTitle(stringArgumentGrid)
+                            ExcelTitle = ExcelApp.ActiveSheet.Range("B1").Value.ToString
                         End If
 
 
@@ -428,7 +428,7 @@ Partial Public Class JSSheetAddin
                         If ExcelFunctions.ValidateRefreshArguments(stringArgumentGrid, stringArgumentStyle, stringArgumentDateLatest, stringArgumentDateOldest, stringArgumentDateRange, stringArgumentSymbolShow, stringArgumentSymbolHide, True) = True Then
 
                             ' Correct Oldest Date When specified
-                            If Not stringArgumentDateRange Is Nothing Then
+                            If Not stringArgumentDateRange Is Nothing Or stringArgumentDateOldest Is Nothing Then
                                 If stringArgumentDateOldest Is Nothing And stringArgumentDateRange Is Nothing Then
                                     stringArgumentDateRange = "1"
                                 ElseIf Not stringArgumentDateOldest Is Nothing Then
@@ -546,6 +546,8 @@ Partial Public Class JSSheetAddin
             '
             ' LOG ERROR
             '
+            ' A failed delete must not leave Excel's prompts switched off.
+            ExcelApp.DisplayAlerts = True
             Library.Debug.ApplicationLog.WriteException(ex, ID, "403")
             System.Windows.Forms.MessageBox.Show(ex.Message, "JSSheet", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
             '
@@ -986,13 +988,13 @@ Partial Public Class JSSheetAddin
                     '
                     System.Windows.Forms.MessageBox.Show("Error Saving Preferences: " + stringErrorMessage, "JSSheet", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Error)
 
-                ElseIf AdxRibbonEditBox_SetID.Text <> "" Then
+                ElseIf AdxRibbonEditBox_SetID.Text.Trim <> "" Then
                     If Not Library.Registry.ApplicationSetting.Save(Library.Registry.ApplicationSetting.RegistryPath.PreferencesExport, Library.Registry.ApplicationSetting.RegistryValue.PreferencesExportDefaultOutputSet, AdxRibbonEditBox_SetID.Text.Trim) Then
                         ' A failed registry write is logged but not reported to the user.
                         Library.Debug.ApplicationLog.WriteMessage("JSSheet Preferences: Could not save OutputSet registry value.", Library.Debug.ApplicationLog.LogEntryType.ErrorMessage)
                     End If
                 Else
-                    ' An empty edit box stores "00000010" as the set ID. No typed ID may start
+                    ' An empty or blank edit box stores "00000010" as the set ID. No typed ID may start
                     ' with "0", so the load code recognizes this value as the default and
                     ' shows an empty box again.
                     If Not Library.Registry.ApplicationSetting.Save(Library.Registry.ApplicationSetting.RegistryPath.PreferencesExport, Library.Registry.ApplicationSetting.RegistryValue.PreferencesExportDefaultOutputSet, "00000010") Then

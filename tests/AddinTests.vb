@@ -57,12 +57,15 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub EmptySetIDBoxSavesTheDefaultSet()
-        Dim host As New Host()
-        Save(RegistryPath.PreferencesExport, RegistryValue.PreferencesExportDefaultOutputSet, "12345678")
-        host.Run("type:")
-        Assert.Equal("00000010", Load(RegistryPath.PreferencesExport, RegistryValue.PreferencesExportDefaultOutputSet))
-        Assert.Contains("SetID box: ", host.Lines)
+    Public Sub EmptyOrBlankSetIDBoxSavesTheDefaultSet()
+        For Each text As String In {"", "   "}
+            Dim host As New Host()
+            Save(RegistryPath.PreferencesExport, RegistryValue.PreferencesExportDefaultOutputSet, "12345678")
+            host.Run("type:" & text)
+            Assert.Equal("00000010", Load(RegistryPath.PreferencesExport, RegistryValue.PreferencesExportDefaultOutputSet))
+            host.Run()
+            Assert.Equal("SetID box: ", host.Lines.Last(Function(line) line.StartsWith("SetID box")))
+        Next
     End Sub
 
     <Fact>

@@ -72,7 +72,7 @@ Public Class DataTests
                                 End Sub)
         Using server = host.StartServer()
             Dim sheet = host.Run("click:Trader Sheet Essential").ActiveSheet
-            Assert.Equal({"ES", "-outputView 1 -outputStyle 1 -outputSet 00000010"}, {sheet.Range("C1").Value, sheet.Range("A1").Value})
+            Assert.Equal({"ES", "-outputView 1 -outputStyle 1 -outputSet 00000010 -dateLatest 12/11/2026 -dateOldest 12/09/2026"}, {sheet.Range("C1").Value, sheet.Range("A1").Value})
             Assert.Equal("trader " & Load(RegistryPath.ToolSetRegistry, RegistryValue.ServerAddress), prefilled)
         End Using
         Assert.Equal("secret", Load(RegistryPath.ToolSetRegistry, RegistryValue.LoginPassword))
@@ -91,7 +91,7 @@ Public Class DataTests
             Assert.Equal({"JSSheet: Login failed: the user name or password is not valid."}, host.Dialogs)
             host.LoginSteps.Enqueue(Sub(form) Login(form, "trader", "secret", "buttonOK"))
             Dim sheet = host.Run("click:Trader Sheet Essential").ActiveSheet
-            Assert.Equal({"ES", "-outputView 1 -outputStyle 1 -outputSet 00000010"}, {sheet.Range("C1").Value, sheet.Range("A1").Value})
+            Assert.Equal({"ES", "-outputView 1 -outputStyle 1 -outputSet 00000010 -dateLatest 12/11/2026 -dateOldest 12/09/2026"}, {sheet.Range("C1").Value, sheet.Range("A1").Value})
         End Using
     End Sub
 

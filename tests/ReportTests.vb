@@ -3,12 +3,12 @@ Imports SELVEREN.Library.Excel.ExcelModule
 Public Class ReportTests
 
     <Fact>
-    Public Sub TraderSheetEssentialWritesTitleArgumentsLegendsAndAColumnPerSymbol()
+    Public Sub TraderSheetEssentialWritesTitleArgumentsLegendsAndAColumnPerSymbolOfEveryDate()
         Dim sheet = New Host().Run("click:Trader Sheet Essential").ActiveSheet
-        Assert.Equal("-outputView 1 -outputStyle 1 -outputSet 00000010", sheet.Range("A1").Value)
-        Assert.Equal("Trader Sheet Essential", sheet.Range("B1").Value)
-        Assert.Equal({"ES", "YM", "NQ", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value, sheet.Range("F1").Value, sheet.Range("G1").Value})
-        Assert.Equal("12/11/2026", sheet.Range("C2").Value)
+        Assert.Equal("-outputView 1 -outputStyle 1 -outputSet 00000010 -dateLatest 12/11/2026 -dateOldest 12/09/2026", sheet.Range("A1").Value)
+        Assert.Equal({"Trader Sheet Essential", "12/09/2026 - 12/11/2026"}, {sheet.Range("B1").Value, sheet.Range("A2").Value})
+        Assert.Equal({"ES", "YM", "NQ", "CD", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value, sheet.Range("F1").Value, sheet.Range("N1").Value, sheet.Range("O1").Value})
+        Assert.Equal({"12/11/2026", "12/09/2026"}, {sheet.Range("C2").Value, sheet.Range("N2").Value})
         Assert.Equal(6047.5, sheet.Range("C3").Value)
         Assert.Equal("# ??/??", sheet.Range("C3").NumberFormat)
         Assert.Equal({RGB(0, 176, 80), RGB(255, 0, 0), RGB(255, 255, 0), RGB(255, 255, 0)}, {sheet.Range("C4").Interior.Color, sheet.Range("C5").Interior.Color, sheet.Range("C6").Interior.Color, sheet.Range("C7").Interior.Color})
@@ -40,7 +40,7 @@ Public Class ReportTests
         For Each report As String() In {({"Integration", "Integration Overlay", "6"}), ({"TT", "TT Integration Overlay", "7"}), ({"CQG", "CQG Integration Overlay", "8"})}
             Dim sheet = New Host().Run("click:" & report(0)).ActiveSheet
             Assert.Equal(report(1), sheet.Range("B1").Value)
-            Assert.Equal("-outputView " & report(2) & " -outputStyle " & report(2) & " -outputSet 00000010", sheet.Range("A1").Value)
+            Assert.Equal("-outputView " & report(2) & " -outputStyle " & report(2) & " -outputSet 00000010 -dateLatest 12/11/2026 -dateOldest 12/09/2026", sheet.Range("A1").Value)
             Assert.Equal("0.00", sheet.Range("C3").NumberFormat)
             Assert.Equal("CD", sheet.Range("F50").Value)
         Next
@@ -50,13 +50,21 @@ Public Class ReportTests
     Public Sub CustomTraderSheetsFilterDatesAndSymbols()
         Dim sheet = New Host().Run("click:Range").ActiveSheet
         Assert.Equal({"ES", "12/11/2026", "CD", "12/10/2026", Nothing}, {sheet.Range("C1").Value, sheet.Range("C2").Value, sheet.Range("J1").Value, sheet.Range("J2").Value, sheet.Range("K1").Value})
-        sheet = New Host().Run("click:Date").ActiveSheet
-        Assert.EndsWith("-dateLatest 12/11/2026 -dateOldest 12/11/2026", sheet.Range("A1").Value)
-        Assert.Equal({"CD", "12/11/2026", Nothing}, {sheet.Range("F1").Value, sheet.Range("F2").Value, sheet.Range("G1").Value})
+        ' Date asks for today: refused while the data ends before today, a one-day sheet once it holds today.
+        Dim today As String = Date.Today.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture)
+        Dim host As New Host()
+        Assert.Equal(1, host.Run("click:Date").ActiveWorkbook.Worksheets.Count)
+        Assert.Equal({"JSSheet: -dateLatest " & today & " is outside the data's dates 12/09/2026 to 12/11/2026." & vbCrLf & "-dateOldest " & today & " is outside the data's dates 12/09/2026 to 12/11/2026." & vbCrLf}, host.Dialogs)
+        host = New Host()
+        Dim indicatorFile As String = IO.Path.Combine(host.WorkFolder, "Data", "Indicator.csv")
+        IO.File.WriteAllText(indicatorFile, IO.File.ReadAllText(indicatorFile).Replace("12/11/2026", today))
+        sheet = host.Run("click:Date").ActiveSheet
+        Assert.EndsWith("-dateLatest " & today & " -dateOldest " & today, sheet.Range("A1").Value)
+        Assert.Equal({"CD", today, Nothing}, {sheet.Range("F1").Value, sheet.Range("F2").Value, sheet.Range("G1").Value})
         sheet = New Host().Run("click:Show").ActiveSheet
-        Assert.Equal({"ES", "YM", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value, sheet.Range("F1").Value})
+        Assert.Equal({"ES", "YM", "CD", "ES", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value, sheet.Range("F1").Value, sheet.Range("K1").Value, sheet.Range("L1").Value})
         sheet = New Host().Run("click:Hide").ActiveSheet
-        Assert.Equal({"ES", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value})
+        Assert.Equal({"ES", "CD", "ES", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("D1").Value, sheet.Range("E1").Value, sheet.Range("H1").Value, sheet.Range("I1").Value})
     End Sub
 
     <Fact>
@@ -64,8 +72,12 @@ Public Class ReportTests
         Dim excelApp = New Host().Run("click:Range", "cell:A1=-outputView 3 -outputStyle 3 -outputSet 00000010 -dateLatest 12/10/2026 -symbolHide es", "click:Refresh")
         Dim sheet = excelApp.ActiveSheet
         Assert.Equal(2, excelApp.ActiveWorkbook.Worksheets.Count)
-        Assert.Equal("Trader Sheet Complete Whole", sheet.Range("B1").Value)
+        Assert.Equal("Trader Sheet Complete", sheet.Range("B1").Value)
         Assert.Equal({"YM", "12/10/2026", "0", "CD", Nothing}, {sheet.Range("C1").Value, sheet.Range("C2").Value, sheet.Range("C3").NumberFormat, sheet.Range("E1").Value, sheet.Range("F1").Value})
+        ' A sheet name that another sheet has stops the write with Excel's message.
+        Dim host As New Host()
+        host.Run("click:Range", "cell:A1=-outputView 2 -outputSet 00000010 -outputExcelSheet sheet1", "click:Refresh")
+        Assert.Equal({"JSSheet: The sheet name sheet1 is already in use."}, host.Dialogs)
     End Sub
 
     <Fact>
@@ -88,6 +100,11 @@ Public Class ReportTests
         Assert.Equal(1, excelApp.ActiveWorkbook.Worksheets.Count)
         Assert.Equal("Sheet1", excelApp.ActiveSheet.Name)
         Assert.Equal({"JSSheet: Cannot delete the last worksheet. At least one worksheet must be present in an Excel workbook."}, host.Dialogs)
+        ' A failed delete leaves the sheet and Excel's prompts on.
+        host = New Host()
+        excelApp = host.Run("click:Show", "protect", "click:Close Sheet")
+        Assert.Equal({2, True}, {excelApp.ActiveWorkbook.Worksheets.Count, excelApp.DisplayAlerts})
+        Assert.Equal({"JSSheet: The workbook's structure is protected."}, host.Dialogs)
     End Sub
 
     <Fact>

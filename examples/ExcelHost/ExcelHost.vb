@@ -48,6 +48,8 @@ Public Module ExcelHost
                     perform = Sub() excelApp.EditingCell = True
                 Case "cell"
                     perform = Sub() excelApp.ActiveSheet.Range(value.Split("="c)(0)).Value = value.Substring(value.IndexOf("="c) + 1)
+                Case "protect"
+                    perform = Sub() excelApp.ActiveWorkbook.ProtectStructure = True
                 Case "sheet"
                     perform = Sub() excelApp.ActiveWorkbook.Worksheets(value).Activate()
                 Case "register", "unregister"

@@ -1,6 +1,7 @@
 ' Stand-in for Excel's object model (Microsoft.Office.Interop.Excel), which cannot be had here:
 ' an in-memory application, workbooks, sheets and cells, with only the members JSSheet calls.
-' Host-side members (EditingCell, UsedCells, Address, FillColor) are for the example and the tests.
+' Host-side members (EditingCell, UsedCells, Address, FillColor, a settable ProtectStructure) are
+' for the example and the tests.
 Imports System.IO
 Imports System.Runtime.InteropServices
 
@@ -106,6 +107,8 @@ Namespace Microsoft.Office.Interop.Excel
     Public Class Workbook
         Public ReadOnly Property Application As _Application
         Public ReadOnly Property Worksheets As Sheets
+        ' While True, sheets cannot be deleted.
+        Public Property ProtectStructure As Boolean
 
         Friend Sub New(app As _Application)
             Application = app
@@ -180,6 +183,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Friend Sub Remove(sheet As Worksheet)
             If Items.Count = 1 Then Throw New COMException("A workbook must contain at least one visible worksheet.")
+            If _book.ProtectStructure Then Throw New COMException("The workbook's structure is protected.")
             Dim index = Items.IndexOf(sheet)
             Items.Remove(sheet)
             If Active Is sheet Then Active = Items(Math.Min(index, Items.Count - 1))
@@ -188,9 +192,19 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Worksheet
         Private ReadOnly _sheets As Sheets
+        Private _name As String
         Friend ReadOnly Cells As New Dictionary(Of String, Range)
 
+        ' As Excel does, a name that another sheet of the workbook has is refused.
         Public Property Name As String
+            Get
+                Return _name
+            End Get
+            Set(value As String)
+                If _sheets.Items.Exists(Function(s) s IsNot Me AndAlso String.Equals(s.Name, value, StringComparison.OrdinalIgnoreCase)) Then Throw New COMException("The sheet name " & value & " is already in use.")
+                _name = value
+            End Set
+        End Property
         Public ReadOnly Property PageSetup As New PageSetup
         Public Property DisplayPageBreaks As Boolean = True
 
