@@ -164,7 +164,7 @@ Module ExcelFunctions
                 Return False
 
             Catch ex As Exception
-                WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "129", Nothing, False)
+                WriteException(ex, JSSheetModule.ID, "129", Nothing, False)
                 Throw New Exception("Error downloading data.")
             End Try
         End If
@@ -190,7 +190,7 @@ Module ExcelFunctions
             End If
         Catch ex As Exception
             Dim cursorPointer As Cursor
-            WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "148", Nothing, False)
+            WriteException(ex, JSSheetModule.ID, "148", Nothing, False)
             cursorPointer = Cursors.Default
             Throw New Exception("Error processing downloaded data.")
         End Try
@@ -360,7 +360,7 @@ Module ExcelFunctions
         Catch ex As Exception
             ' Exceptions thrown by LoadMarketData carry generic messages, and those are what the
             ' user sees here.
-            WriteException(ex, "{FEE0EB89-3E4E-47C3-B5A2-E6B24DBBFA1F}", "297", Nothing, False)
+            WriteException(ex, JSSheetAddin.ID, "297", Nothing, False)
             MessageBox.Show(ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
@@ -673,7 +673,7 @@ Module ExcelFunctions
             End Select
 
         Catch ex As Exception
-            WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "399", Nothing, False)
+            WriteException(ex, JSSheetModule.ID, "399", Nothing, False)
             MessageBox.Show(ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
@@ -708,7 +708,7 @@ Module ExcelFunctions
             ' True only when the used range was cleared. Any exception is logged and gives False.
             Return True
         Catch ex As Exception
-            WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "426", Nothing, False)
+            WriteException(ex, JSSheetModule.ID, "426", Nothing, False)
             Return False
         Finally
             ' Release objects
@@ -798,7 +798,7 @@ Module ExcelFunctions
 
             Return returnValue
         Catch ex As Exception
-            WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "501", Nothing, False)
+            WriteException(ex, JSSheetModule.ID, "501", Nothing, False)
             Return False
         End Try
     End Function ' ValidateRefreshArguments
@@ -859,7 +859,7 @@ Module ExcelFunctions
             Return True
 
         Catch ex As Exception
-            WriteException(ex, "{FEE0EB89-3E4E-47C3-B5A2-E6B24DBBFA1F}", "550", Nothing, False)
+            WriteException(ex, JSSheetAddin.ID, "550", Nothing, False)
             MessageBox.Show(ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         End Try
@@ -925,7 +925,7 @@ Module ExcelFunctions
             End If
 
         Catch ex As Exception
-            WriteException(ex, "{FEE0EB89-3E4E-47C3-B5A2-E6B24DBBFA1F}", "615", Nothing, False)
+            WriteException(ex, JSSheetAddin.ID, "615", Nothing, False)
             MessageBox.Show(ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return Nothing
         End Try
@@ -1014,7 +1014,7 @@ Module ExcelFunctions
             End If
 
         Catch ex As Exception
-            WriteException(ex, "{445C4797-07D7-4640-B7AA-6C3D5543B899}", "1102", Nothing, False)
+            WriteException(ex, JSSheetModule.ID, "1102", Nothing, False)
             Return False
         Finally
             If Not sheet Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(sheet)

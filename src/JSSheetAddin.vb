@@ -295,7 +295,7 @@ Partial Public Class JSSheetAddin
         '
         ' Disable Ribbon Buttons and Edit Box
         '
-        If e.Message = 2025 Then
+        If e.Message = ApplicationDefine.RIBBON_OFF_MESSAGE Then
             ' Every command except Stop Execution is disabled, so no sheet can be started,
             ' refreshed or deleted while one is being built.
             AdxRibbonButton_TraderSheetEssential.Enabled = False
@@ -322,7 +322,7 @@ Partial Public Class JSSheetAddin
             '
             ' Enable Ribbon Buttons and Edit Box
             '
-        ElseIf e.Message = 2026 Then
+        ElseIf e.Message = ApplicationDefine.RIBBON_ON_MESSAGE Then
             ' Re-enables every control that 2025 disabled. Stop Execution was never turned off
             ' and stays enabled.
             AdxRibbonButton_TraderSheetEssential.Enabled = True
@@ -349,7 +349,7 @@ Partial Public Class JSSheetAddin
             '
             ' Wait for Check For Update
             '
-        ElseIf e.Message = 2027 Then
+        ElseIf e.Message = ApplicationDefine.WAIT_MESSAGE Then
             ' Ten passes of one second each hold this handler for about 10 seconds. DoEvents
             ' in each pass keeps Excel painting and processing input during the wait.
             For i As Integer = 1 To 10
