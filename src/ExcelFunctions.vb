@@ -56,7 +56,7 @@ Module ExcelFunctions
         If setID Is Nothing Then setID = "00000010"
 
         ' Determine expected name of downloaded set files
-        Dim managedToolSet As String = ExpendPath(Load(RegistryPath.ToolSetRegistry, RegistryValue.ManagedToolSet))
+        Dim managedToolSet As String = ExpandPath(Load(RegistryPath.ToolSetRegistry, RegistryValue.ManagedToolSet))
         ' Both server file names are needed twice: for the second local check and for the login
         ' form.
         Dim serverIndicatorFilename As String = CreateServerFilename(setID, "indicator")
@@ -489,19 +489,19 @@ Module ExcelFunctions
                             Dim columnPriceMap As String = "C"
                             ' One column per symbol in outputList order, starting at C. For
                             ' example, three symbols fill C, D and E.
-                            For Each ntnRow As Integer In outputList
+                            For Each indicatorRow As Integer In outputList
                                 ' Write price data
                                 If ApplicationDefine.JSSheetIsRunning Then
-                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     ' And evaluates both sides, so SetPriceMapStartIndex is called
                                     ' for every symbol even when PmapStatus is False. AndAlso
                                     ' would skip that call.
-                                    If marketIndicator.PmapStatus(ntnRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(ntnRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(ntnRow)) Then
-                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "8", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "10", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    If marketIndicator.PmapStatus(indicatorRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(indicatorRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(indicatorRow)) Then
+                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "8", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "10", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     Else
-                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "8", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "10", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "8", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "10", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
                                     ' CInt(Count.ToString()) is just the list count. With 4
                                     ' symbols, the third column reports PercentComplete(3, 4).
@@ -544,16 +544,16 @@ Module ExcelFunctions
 
                             ' Row 2 is date, starts at column C
                             Dim columnPriceMap As String = "C"
-                            For Each ntnRow As Integer In outputList
+                            For Each indicatorRow As Integer In outputList
                                 ' Write price data
                                 If ApplicationDefine.JSSheetIsRunning Then
-                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                    If marketIndicator.PmapStatus(ntnRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(ntnRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(ntnRow)) Then
-                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    If marketIndicator.PmapStatus(indicatorRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(indicatorRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(indicatorRow)) Then
+                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     Else
-                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
                                     app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
                                     WriteFooter(targetSheet, columnPriceMap, "45", outputView, outputStyle, "", 11)
@@ -591,21 +591,21 @@ Module ExcelFunctions
 
                             ' Row 2 is date, starts at column C
                             Dim columnPriceMap As String = "C"
-                            For Each ntnRow As Integer In outputList
+                            For Each indicatorRow As Integer In outputList
                                 ' Write price data
                                 If ApplicationDefine.JSSheetIsRunning Then
-                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                    If marketIndicator.PmapStatus(ntnRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(ntnRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(ntnRow)) Then
-                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    If marketIndicator.PmapStatus(indicatorRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(indicatorRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(indicatorRow)) Then
+                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     Else
-                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
                                     app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
                                     ' The bias cells for each symbol go in the same column, at row
                                     ' 48.
-                                    WriteMarketBiasData(targetSheet, columnPriceMap, "48", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketBiasData(targetSheet, columnPriceMap, "48", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     WriteFooter(targetSheet, columnPriceMap, "50", outputView, outputStyle, "", 11)
                                     count += 1
                                     columnPriceMap = NextColumn(columnPriceMap)
@@ -641,19 +641,19 @@ Module ExcelFunctions
 
                             ' Row 2 is date, starts at column C
                             Dim columnPriceMap As String = "C"
-                            For Each ntnRow As Integer In outputList
+                            For Each indicatorRow As Integer In outputList
                                 ' Write price data
                                 If ApplicationDefine.JSSheetIsRunning Then
-                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                    If marketIndicator.PmapStatus(ntnRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(ntnRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(ntnRow)) Then
-                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketColorData(targetSheet, columnPriceMap, "1", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    If marketIndicator.PmapStatus(indicatorRow) And marketPriceMap.SetPriceMapStartIndex(marketIndicator.MarketSymbol(indicatorRow, GlobalDefine.OutputStyle.SYMBOL, True), marketIndicator.DisplayDate(indicatorRow)) Then
+                                        WriteMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     Else
-                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
-                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                        WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
                                     app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
-                                    WriteMarketBiasData(targetSheet, columnPriceMap, "48", ntnRow, marketIndicator, marketPriceMap, outputView, outputStyle)
+                                    WriteMarketBiasData(targetSheet, columnPriceMap, "48", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     WriteFooter(targetSheet, columnPriceMap, "50", outputView, outputStyle, "", 11)
                                     count += 1
                                     columnPriceMap = NextColumn(columnPriceMap)
@@ -736,17 +736,17 @@ Module ExcelFunctions
             errMessage = Nothing
 
             ' Convert form and style settings to null or enumerated value
-            Dim outputView2 As GlobalDefine.OutputView = GetViewEnum(outputView) ' Output View
-            Dim outputStyle1 As GlobalDefine.OutputStyle = GetStyleEnum(outputStyle) ' Output Style
+            Dim viewEnum As GlobalDefine.OutputView = GetViewEnum(outputView) ' Output View
+            Dim styleEnum As GlobalDefine.OutputStyle = GetStyleEnum(outputStyle) ' Output Style
 
             ' Validate arguments
-            If CInt(outputView2) = 0 Then
+            If CInt(viewEnum) = 0 Then
                 ' An enum value of 0 counts as invalid. Appending onto Nothing starts the text
                 ' with a line break, so each error gets its own line.
                 errMessage += vbCrLf + "-outputView value is invalid"
                 returnValue = False
             End If
-            If CInt(outputStyle1) = 0 Then
+            If CInt(styleEnum) = 0 Then
                 errMessage += vbCrLf + "-outputStyle value is invalid"
                 returnValue = False
             End If

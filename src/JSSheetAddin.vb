@@ -392,11 +392,11 @@ Partial Public Class JSSheetAddin
 
 
                         ' Get Arguments From Spreadsheet
-                        Dim stringExcelGrid As String = ExcelApp.ActiveSheet.Range("A1").Value.ToString.Trim
+                        Dim stringExcelArguments As String = ExcelApp.ActiveSheet.Range("A1").Value.ToString.Trim
                         ' Each switch is parsed out of the same A1 text, and this only runs
                         ' after ValidArgumentString accepted that cell. A switch that is
                         ' absent comes back as Nothing, which the defaults below rely on.
-                        Dim stringArgumentGrid As String = ExcelFunctions.GetArgumentFromCell(ExcelApp.ActiveSheet.Range("A1").Value.ToString, "-outputView")
+                        Dim stringArgumentView As String = ExcelFunctions.GetArgumentFromCell(ExcelApp.ActiveSheet.Range("A1").Value.ToString, "-outputView")
                         Dim stringArgumentStyle As String = ExcelFunctions.GetArgumentFromCell(ExcelApp.ActiveSheet.Range("A1").Value.ToString, "-outputStyle")
                         Dim stringArgumentSet As String = ExcelFunctions.GetArgumentFromCell(ExcelApp.ActiveSheet.Range("A1").Value.ToString, "-outputSet")
                         Dim stringArgumentDateLatest As String = ExcelFunctions.GetArgumentFromCell(ExcelApp.ActiveSheet.Range("A1").Value.ToString, "-dateLatest")
@@ -409,23 +409,23 @@ Partial Public Class JSSheetAddin
                         ' Process Default Arguments
                         Dim ExcelTitle As String = Nothing
                         ' A sheet without -outputView is treated as view "1".
-                        If stringArgumentGrid Is Nothing Then stringArgumentGrid = "1"
+                        If stringArgumentView Is Nothing Then stringArgumentView = "1"
                         If stringArgumentStyle Is Nothing Then
                             ' Without -outputStyle, the style follows the view's default. A
                             ' default of "0" is replaced by "1".
-                            stringArgumentStyle = Library.Utilities.Utilities.GetDefaultStyle(stringArgumentGrid)
+                            stringArgumentStyle = Library.Utilities.Utilities.GetDefaultStyle(stringArgumentView)
                             If stringArgumentStyle = "0" Then stringArgumentStyle = "1"
                         End If
                         ' Get Title
                         If ExcelApp.ActiveSheet.Range("B1").Value Is Nothing Then
-                            ExcelTitle = Library.Utilities.Utilities.GetDefaultTitle(stringArgumentGrid)
+                            ExcelTitle = Library.Utilities.Utilities.GetDefaultTitle(stringArgumentView)
                         Else
                             ExcelTitle = ExcelApp.ActiveSheet.Range("B1").Value.ToString
                         End If
 
 
                         ' Validate Arguments
-                        If ExcelFunctions.ValidateRefreshArguments(stringArgumentGrid, stringArgumentStyle, stringArgumentDateLatest, stringArgumentDateOldest, stringArgumentDateRange, stringArgumentSymbolShow, stringArgumentSymbolHide, True) = True Then
+                        If ExcelFunctions.ValidateRefreshArguments(stringArgumentView, stringArgumentStyle, stringArgumentDateLatest, stringArgumentDateOldest, stringArgumentDateRange, stringArgumentSymbolShow, stringArgumentSymbolHide, True) = True Then
 
                             ' Correct Oldest Date When specified
                             If Not stringArgumentDateRange Is Nothing Or stringArgumentDateOldest Is Nothing Then
@@ -444,7 +444,7 @@ Partial Public Class JSSheetAddin
                             End If
 
                             ' Set enumerations
-                            Dim enumExcelView As GlobalDefine.OutputView = Library.Utilities.Utilities.GetViewEnum(stringArgumentGrid)
+                            Dim enumExcelView As GlobalDefine.OutputView = Library.Utilities.Utilities.GetViewEnum(stringArgumentView)
                             Dim enumExcelStyle As GlobalDefine.OutputStyle = Library.Utilities.Utilities.GetStyleEnum(stringArgumentStyle)
 
                             ' Set other arguments
@@ -462,7 +462,7 @@ Partial Public Class JSSheetAddin
                             Dim stringArgumentSymbolHideReport As String = stringArgumentSymbolHide
 
                             ' Create Sheet 
-                            ExcelFunctions.CreateExcelSheet(ExcelApp, False, stringArgumentSheet, enumExcelView, enumExcelStyle, stringExcelGrid, stringArgumentLatestDate, stringArgumentOldestDate, stringArgumentRangeDate, stringArgumentSymbolShowReport, stringArgumentSymbolHideReport, stringArgumentOutputExcelSheet, stringArgumentSetID, True)
+                            ExcelFunctions.CreateExcelSheet(ExcelApp, False, stringArgumentSheet, enumExcelView, enumExcelStyle, stringExcelArguments, stringArgumentLatestDate, stringArgumentOldestDate, stringArgumentRangeDate, stringArgumentSymbolShowReport, stringArgumentSymbolHideReport, stringArgumentOutputExcelSheet, stringArgumentSetID, True)
 
                         End If
                     Else
@@ -494,7 +494,7 @@ Partial Public Class JSSheetAddin
         Dim ExcelWorksheets As Microsoft.Office.Interop.Excel.Sheets = Nothing
         Dim ExcelWorksheet As Microsoft.Office.Interop.Excel.Worksheet = Nothing
         Dim ExcelWorksheetActiveRange As Microsoft.Office.Interop.Excel.Range = Nothing
-        Dim stringExcelGrid As String = Nothing
+        Dim stringExcelArguments As String = Nothing
         '
         ' EXECUTE
         '
@@ -519,12 +519,12 @@ Partial Public Class JSSheetAddin
                     ExcelWorksheetActiveRange = ExcelWorksheet.Range("A1")
                     ' Any value in A1 marks the sheet as a JSSheet report.
                     If ExcelWorksheet.Range("A1").Value IsNot Nothing Then
-                        stringExcelGrid = ExcelWorksheet.Range("A1").Value.ToString.Trim
+                        stringExcelArguments = ExcelWorksheet.Range("A1").Value.ToString.Trim
                     End If
                     '
                     ' IS THIS A JSSHEET
                     '
-                    If Not stringExcelGrid Is Nothing Then
+                    If Not stringExcelArguments Is Nothing Then
                         ' Excel's delete confirmation is suppressed for report sheets and
                         ' switched back on once the sheet is gone.
                         ExcelApp.DisplayAlerts = False

@@ -124,7 +124,7 @@ Namespace Library.Utilities
             child.Location = New Point(parentLeft + (parentWidth - child.Width) \ 2 + offset.X, parentTop + (parentHeight - child.Height) \ 2 + offset.Y)
         End Sub
 
-        Public Shared Function ExpendPath(ByVal path As String) As String
+        Public Shared Function ExpandPath(ByVal path As String) As String
             Return If(path Is Nothing, "", Environment.ExpandEnvironmentVariables(path))
         End Function
 
