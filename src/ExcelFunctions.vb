@@ -24,15 +24,6 @@ Module ExcelFunctions
         If Not saveLoginCredentialsSetting Is Nothing And saveLoginCredentialsSetting <> "" Then
             ApplicationDefine.SaveLoginCredentialsSetting = CBool(saveLoginCredentialsSetting)
         End If
-
-        ' Set minimize option from registry setting
-        Dim setting As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.MinimizeIndicatorImage)
-
-        Dim serverAddress As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.ServerAddress)
-        Dim cacheDataOnly As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.CacheDataOnly)
-        Dim downloadDirectory As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.DownloadDirectory)
-        Dim showServerMessage As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.ShowServerMessage)
-        Dim zipDownload As String = Load(RegistryPath.ToolSetRegistry, RegistryValue.ZipDownload)
     End Sub ' ReadSettingFromRegistry
 
     ' Load market indicator and pricemap data from csv file on server, external, or local
@@ -173,7 +164,6 @@ Module ExcelFunctions
         ' both file names set.
         Try
             ' Load client data
-            Dim cursorPointer As Cursor = Cursors.WaitCursor
             ' Load new set of data from csv indicator data file; using array list
             marketIndicator.Load(downloadTmpDirectory & "\" & downloadTmpIndicatorFilename, SELVEREN.Data.Indicator.MarketIndicator.FileType.Csv)
             ' Lets the host pump messages between the two file loads.
@@ -189,9 +179,7 @@ Module ExcelFunctions
                 End If
             End If
         Catch ex As Exception
-            Dim cursorPointer As Cursor
             WriteException(ex, JSSheetModule.ID, "148", Nothing, False)
-            cursorPointer = Cursors.Default
             Throw New Exception("Error processing downloaded data.")
         End Try
 
@@ -223,8 +211,6 @@ Module ExcelFunctions
         Dim books As Excel.Workbooks = Nothing
         Dim sheet As Excel.Worksheet = Nothing
         Dim sheets As Excel.Sheets = Nothing
-        Dim workingRange As Excel.Range = Nothing
-        book = Nothing
 
         Try
             ' Starts a separate Excel instance, not the host the add-in runs in.
@@ -248,7 +234,6 @@ Module ExcelFunctions
             MessageBox.Show("Error: " + ex.Message, "JSSheet", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Release all used com objects
-            If Not workingRange Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(workingRange)
             ' Released child-first, in reverse order of acquisition, ending with the application.
             If Not sheet Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(sheet)
             If Not sheets Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(sheets)
@@ -387,7 +372,6 @@ Module ExcelFunctions
                                     Optional ByVal argDateLatest As String = Nothing, _
                                     Optional ByVal argDateOldest As String = Nothing) As Boolean
         Dim targetSheet As Excel.Worksheet = Nothing
-        Dim workRange As Excel.Range = Nothing
         ' Starts at 1, so after the first column PercentComplete reports 1 of the total.
         Dim count As Integer = 1
         Dim dateLatest As String = Nothing
@@ -477,7 +461,6 @@ Module ExcelFunctions
                     WritePriceMapMetricsLegend(targetSheet, "A", "8", outputView, outputStyle, "MarketMetrics")
                     WritePriceMapLegend(targetSheet, "A", "10", outputView, outputStyle, "MarketStructure")
                     WriteFooterLegend(targetSheet, "A", "36", outputView, outputStyle, "")
-                    Dim displayDateFirst As String = marketIndicator.DisplayDateFirst
 
                     ' Write output data into target spreadsheet
                     If Not marketIndicator Is Nothing Then
@@ -503,9 +486,9 @@ Module ExcelFunctions
                                         WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "8", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                         WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "10", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
-                                    ' CInt(Count.ToString()) is just the list count. With 4
-                                    ' symbols, the third column reports PercentComplete(3, 4).
-                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
+                                    ' With 4 symbols, the third column reports
+                                    ' PercentComplete(3, 4).
+                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, outputList.Count)
                                     WriteFooter(targetSheet, columnPriceMap, "36", outputView, outputStyle, "", 11)
                                     count += 1
                                     columnPriceMap = NextColumn(columnPriceMap)
@@ -534,7 +517,6 @@ Module ExcelFunctions
                     WritePriceMapMetricsLegend(targetSheet, "A", "14", outputView, outputStyle, "MarketMetrics")
                     WritePriceMapLegend(targetSheet, "A", "19", outputView, outputStyle, "MarketStructure")
                     WriteFooterLegend(targetSheet, "A", "45", outputView, outputStyle, "")
-                    Dim displayDateFirst As String = marketIndicator.DisplayDateFirst
 
                     ' Write output data into target spreadsheet
                     If Not marketIndicator Is Nothing Then
@@ -555,7 +537,7 @@ Module ExcelFunctions
                                         WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                         WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
-                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
+                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, outputList.Count)
                                     WriteFooter(targetSheet, columnPriceMap, "45", outputView, outputStyle, "", 11)
                                     count += 1
                                     columnPriceMap = NextColumn(columnPriceMap)
@@ -581,7 +563,6 @@ Module ExcelFunctions
                     WritePriceMapLegend(targetSheet, "A", "19", outputView, outputStyle, "MarketStructure")
                     WriteMarketBiasLegend(targetSheet, "A", "48", outputView, outputStyle, "MarketBias") ' A48 to A50 are legends for market bias
                     WriteFooterLegend(targetSheet, "A", "50", outputView, outputStyle, "")
-                    Dim displayDateFirst As String = marketIndicator.DisplayDateFirst
 
                     ' Write output data into target spreadsheet
                     If Not marketIndicator Is Nothing Then
@@ -602,7 +583,7 @@ Module ExcelFunctions
                                         WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                         WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
-                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
+                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, outputList.Count)
                                     ' The bias cells for each symbol go in the same column, at row
                                     ' 48.
                                     WriteMarketBiasData(targetSheet, columnPriceMap, "48", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
@@ -631,7 +612,6 @@ Module ExcelFunctions
                     WritePriceMapLegend(targetSheet, "A", "19", outputView, outputStyle, "MarketStructure")
                     WriteMarketBiasLegend(targetSheet, "A", "48", outputView, outputStyle, "MarketBias") ' A48 to A50 are legends for market bias
                     WriteFooterLegend(targetSheet, "A", "50", outputView, outputStyle, "")
-                    Dim displayDateFirst As String = marketIndicator.DisplayDateFirst
 
                     ' Write output data into target spreadsheet
                     If Not marketIndicator Is Nothing Then
@@ -652,7 +632,7 @@ Module ExcelFunctions
                                         WriteEmptyMarketPriceMapMetricData(targetSheet, columnPriceMap, "14", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                         WriteEmptyMarketPriceMapData(targetSheet, columnPriceMap, "19", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     End If
-                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, CInt(outputList.Count.ToString()))
+                                    app.StatusBar = "JSSheet Running...  (Press Ctrl+Q to stop)  Total: " & outputList.Count.ToString() & "  Completed: " & PercentComplete(count, outputList.Count)
                                     WriteMarketBiasData(targetSheet, columnPriceMap, "48", indicatorRow, marketIndicator, marketPriceMap, outputView, outputStyle)
                                     WriteFooter(targetSheet, columnPriceMap, "50", outputView, outputStyle, "", 11)
                                     count += 1
@@ -678,7 +658,6 @@ Module ExcelFunctions
             Return False
         Finally
             ' Release objects
-            If Not workRange Is Nothing Then Runtime.InteropServices.Marshal.ReleaseComObject(workRange)
             ' Only the sheet reference is released. The sheet itself stays in the workbook.
             If Not targetSheet Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(targetSheet) Then Runtime.InteropServices.Marshal.ReleaseComObject(targetSheet)
         End Try
@@ -740,13 +719,13 @@ Module ExcelFunctions
             Dim styleEnum As GlobalDefine.OutputStyle = GetStyleEnum(outputStyle) ' Output Style
 
             ' Validate arguments
-            If CInt(viewEnum) = 0 Then
+            If viewEnum = 0 Then
                 ' An enum value of 0 counts as invalid. Appending onto Nothing starts the text
                 ' with a line break, so each error gets its own line.
                 errMessage += vbCrLf + "-outputView value is invalid"
                 returnValue = False
             End If
-            If CInt(styleEnum) = 0 Then
+            If styleEnum = 0 Then
                 errMessage += vbCrLf + "-outputStyle value is invalid"
                 returnValue = False
             End If
@@ -893,7 +872,6 @@ Module ExcelFunctions
         ' Nothing.
         Dim argumentArray() As String
         Dim splitList() As String
-        Dim invalidArgument As String
 
         Try
             ' Retrieve arguments
@@ -901,7 +879,6 @@ Module ExcelFunctions
             ' A Nothing argumentString throws here. It is logged, shown to the user, and the
             ' function returns Nothing.
             argumentArray = argumentString.Split(splitList, StringSplitOptions.None)
-            invalidArgument = Nothing
 
             ' Look for the requested argument
             Dim name As String

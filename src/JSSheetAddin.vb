@@ -448,21 +448,16 @@ Partial Public Class JSSheetAddin
                             Dim enumExcelStyle As GlobalDefine.OutputStyle = Library.Utilities.Utilities.GetStyleEnum(stringArgumentStyle)
 
                             ' Set other arguments
-                            Dim stringArgumentSheet As String = ExcelTitle
-                            ' The set ID comes from the sheet's own -outputSet argument, not
-                            ' from the registry. A refresh therefore keeps the data set the
-                            ' sheet was built with, even after the SetID preference changes.
-                            Dim stringArgumentSetID As String = stringArgumentSet
                             ' Dates read from the cell are converted to US format before being
                             ' passed on, the same conversion the Date button applies.
                             Dim stringArgumentOldestDate As String = Library.Utilities.Utilities.FormatDateStringToUSFormat(stringArgumentDateOldest)
                             Dim stringArgumentLatestDate As String = Library.Utilities.Utilities.FormatDateStringToUSFormat(stringArgumentDateLatest)
-                            Dim stringArgumentRangeDate As String = stringArgumentDateRange
-                            Dim stringArgumentSymbolShowReport As String = stringArgumentSymbolShow
-                            Dim stringArgumentSymbolHideReport As String = stringArgumentSymbolHide
 
                             ' Create Sheet 
-                            ExcelFunctions.CreateExcelSheet(ExcelApp, False, stringArgumentSheet, enumExcelView, enumExcelStyle, stringExcelArguments, stringArgumentLatestDate, stringArgumentOldestDate, stringArgumentRangeDate, stringArgumentSymbolShowReport, stringArgumentSymbolHideReport, stringArgumentOutputExcelSheet, stringArgumentSetID, True)
+                            ' The set ID comes from the sheet's own -outputSet argument, not
+                            ' from the registry. A refresh therefore keeps the data set the
+                            ' sheet was built with, even after the SetID preference changes.
+                            ExcelFunctions.CreateExcelSheet(ExcelApp, False, ExcelTitle, enumExcelView, enumExcelStyle, stringExcelArguments, stringArgumentLatestDate, stringArgumentOldestDate, stringArgumentDateRange, stringArgumentSymbolShow, stringArgumentSymbolHide, stringArgumentOutputExcelSheet, stringArgumentSet, True)
 
                         End If
                     Else

@@ -16,12 +16,8 @@ Namespace Library.Registry
         Public Enum RegistryValue
             PreferencesExportDefaultOutputSet
             SaveLoginCredentials
-            MinimizeIndicatorImage
             ServerAddress
             CacheDataOnly
-            DownloadDirectory
-            ShowServerMessage
-            ZipDownload
             ManagedToolSet
             LoginUsername
             LoginPassword
