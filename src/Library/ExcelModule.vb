@@ -111,20 +111,20 @@ Namespace Library.Excel
         ''' Symbol, date and last price of the line, then its states as filled cells down to the
         ''' row above the metrics block.
         ''' </summary>
-        Public Sub WriteMarketColorData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+        Public Sub WriteMarketColorData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
             Dim top As Integer = CInt(row)
-            WriteValue(sheet, column, top, marketIndicator.MarketSymbol(ntnRow, style)).Font.Bold = True
-            WriteValue(sheet, column, top + 1, marketIndicator.DisplayDate(ntnRow))
-            WriteValue(sheet, column, top + 2, marketIndicator.MarketLast(ntnRow), Nothing, PriceFormat(style))
+            WriteValue(sheet, column, top, marketIndicator.MarketSymbol(indicatorRow, style)).Font.Bold = True
+            WriteValue(sheet, column, top + 1, marketIndicator.DisplayDate(indicatorRow))
+            WriteValue(sheet, column, top + 2, marketIndicator.MarketLast(indicatorRow), Nothing, PriceFormat(style))
             For state As Integer = 1 To Math.Min(marketIndicator.StateCount(), MetricsRow(view) - top - 3)
-                WriteValue(sheet, column, top + 2 + state, Nothing, StateColor(marketIndicator.MarketState(ntnRow, state)))
+                WriteValue(sheet, column, top + 2 + state, Nothing, StateColor(marketIndicator.MarketState(indicatorRow, state)))
             Next
         End Sub
 
         ''' <summary>
         ''' The High and Low of the price map group found by SetPriceMapStartIndex.
         ''' </summary>
-        Public Sub WriteMarketPriceMapMetricData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+        Public Sub WriteMarketPriceMapMetricData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
             WriteValue(sheet, column, CInt(row), marketPriceMap.GroupPrice("High"), Nothing, PriceFormat(style))
             WriteValue(sheet, column, CInt(row) + 1, marketPriceMap.GroupPrice("Low"), Nothing, PriceFormat(style))
         End Sub
@@ -132,23 +132,23 @@ Namespace Library.Excel
         ''' <summary>
         ''' The structure levels of the group, highest first, filled by type, as many as fit.
         ''' </summary>
-        Public Sub WriteMarketPriceMapData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+        Public Sub WriteMarketPriceMapData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
             Dim levels As List(Of KeyValuePair(Of String, Double)) = marketPriceMap.GroupLevels()
             For i As Integer = 0 To Math.Min(levels.Count, StructureEndRow(view) - CInt(row) + 1) - 1
                 WriteValue(sheet, column, CInt(row) + i, levels(i).Value, LevelColor(levels(i).Key), PriceFormat(style))
             Next
         End Sub
 
-        Public Sub WriteEmptyMarketPriceMapMetricData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+        Public Sub WriteEmptyMarketPriceMapMetricData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
             WriteValue(sheet, column, CInt(row), "N/A")
         End Sub
 
-        Public Sub WriteEmptyMarketPriceMapData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+        Public Sub WriteEmptyMarketPriceMapData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
             WriteValue(sheet, column, CInt(row), "N/A")
         End Sub
 
-        Public Sub WriteMarketBiasData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal ntnRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
-            WriteValue(sheet, column, CInt(row), marketIndicator.MarketBias(ntnRow), StateColor(marketIndicator.MarketBias(ntnRow)))
+        Public Sub WriteMarketBiasData(ByVal sheet As Worksheet, ByVal column As String, ByVal row As String, ByVal indicatorRow As Integer, ByVal marketIndicator As MarketIndicator, ByVal marketPriceMap As MarketPriceMap, ByVal view As GlobalDefine.OutputView, ByVal style As GlobalDefine.OutputStyle)
+            WriteValue(sheet, column, CInt(row), marketIndicator.MarketBias(indicatorRow), StateColor(marketIndicator.MarketBias(indicatorRow)))
         End Sub
 
         ''' <summary>
